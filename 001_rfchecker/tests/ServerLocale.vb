@@ -30,7 +30,7 @@ Public Class ServerLocale
     ''' Scrive rel.txt: un nome di archivio per riga, cifrato con la chiave vuota.
     ''' </summary>
     Public Sub Elenco(ParamArray archivi() As String)
-        Dim cifratura As New rf_checker.RF_Crypt
+        Dim cifratura As New RF_Crypt
         File.WriteAllLines(Path.Combine(cartella, "rel.txt"), archivi.Select(Function(a) cifratura.ToHex2(cifratura.RijndaelEncrypt(String.Empty, a))))
     End Sub
 

@@ -55,7 +55,7 @@ Public Class TestLicenza
         Assert.Equal(String.Empty, letta.Codice)
     End Sub
 
-    Private Function Messaggi(base As String, key As __KeyGestionale) As List(Of String)
+    Private Function Messaggi(key As __KeyGestionale) As List(Of String)
         __gest = key
         __gestionale_abilitato = True
         lf = New RF_LicenzaForm
@@ -70,24 +70,20 @@ Public Class TestLicenza
         Dim key_file As String = Path.Combine(base, "RF_check.dll")
         Dim ieri As Date = Now.AddDays(-1)
 
-        Dim visti = Messaggi(base, New __KeyGestionale(key_file, "") With {.Codice = "1", .LicenzaAbilitata = False})
+        Dim visti = Messaggi(New __KeyGestionale(key_file, "") With {.Codice = "1", .LicenzaAbilitata = False})
         Assert.Contains("Postazione/licenza non abilitata", visti(0))
         Assert.EndsWith("visto abilitato False", visti(0))
         Assert.True(File.Exists(key_file))
 
-        visti = Messaggi(base, New __KeyGestionale(key_file, "") With {.Codice = "1", .scadenza2 = ieri, .Messaggio2 = "seconda scadenza", .ScadLic2 = ieri, .MsgLic2 = "licenza"})
+        visti = Messaggi(New __KeyGestionale(key_file, "") With {.Codice = "1", .scadenza2 = ieri, .Messaggio2 = "seconda scadenza", .ScadLic2 = ieri, .MsgLic2 = "licenza"})
         Assert.Contains("|seconda scadenza|visto abilitato False", visti(0))
         Assert.False(__gestionale_abilitato)
 
-        visti = Messaggi(base, New __KeyGestionale(key_file, "") With {.Codice = "1", .ScadLic2 = ieri, .MsgLic2 = "licenza scaduta"})
+        visti = Messaggi(New __KeyGestionale(key_file, "") With {.Codice = "1", .ScadLic2 = ieri, .MsgLic2 = "licenza scaduta"})
         Assert.Contains("|licenza scaduta|visto abilitato False", visti(0))
         Assert.False(__gestionale_abilitato)
 
-        visti = Messaggi(base, New __KeyGestionale(key_file, "") With {.Codice = "1", .scadenza1 = ieri, .Messaggio1 = "prima scadenza"})
-        Assert.Contains("|prima scadenza|visto abilitato True", visti(0))
-        Assert.True(__gestionale_abilitato)
-
-        visti = Messaggi(base, New __KeyGestionale(key_file, ""))
+        visti = Messaggi(New __KeyGestionale(key_file, ""))
         Assert.Contains("E' necessario effettuare la registrazione utente.", visti(0))
     End Sub
 

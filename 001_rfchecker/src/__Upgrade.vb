@@ -37,13 +37,14 @@ Public Class __Upgrade
     Public Function ScaricaElencoVersioni(Optional ByVal silenzioso As Boolean = True) As Boolean
         Dim _trovato As Boolean = False
         Try
-            Dim _down As New System.Net.WebClient
-            Dim _add As String = "http://" & server_download & "/download/rel.txt"
-            Dim _uri As New Uri(_add)
-            _down.DownloadFile(_uri, file_versioni)
+            Using _down As New System.Net.WebClient
+                Dim _add As String = "https://" & server_download & "/download/rel.txt"
+                Dim _uri As New Uri(_add)
+                _down.DownloadFile(_uri, file_versioni)
+            End Using
             _trovato = True
         Catch er As Exception
-            If Not __silenzioso Then
+            If Not silenzioso Then
                 __RF_errore.Show(er)
             End If
         End Try
@@ -81,10 +82,14 @@ Public Class __Upgrade
                     If LCase(_sp(0).ToString).Contains(LCase(stringa_ricerca)) Then
                         Dim _rel_sorgente As String = _sp(1).PadLeft(2, "0"c) & _sp(2).PadLeft(2, "0"c) & _sp(3).PadLeft(2, "0"c) & _sp(4).PadLeft(2, "0"c)
                         If _rel_sorgente > _rel_controllo Then
+                            If Not esegui_download Then
+                                _release_trovata = _rel_sorgente
+                                Exit Try
+                            End If
                             'scarica
                             Dim _local_file As String = Path.Combine(directory_aggiornamenti, ln)
                             IO.File.Delete(file_upgrade)
-                            Dim _uri As New Uri("http://" & server_download & "/download/" & ln)
+                            Dim _uri As New Uri("https://" & server_download & "/download/" & ln)
                             W.DownloadFile(_uri, _local_file)
                             'estrai
                             Dim _cmd As String = Chr(34) & Path.Combine(__cartella_common, "7za.exe") & Chr(34) & " e " & Chr(34) & _local_file & Chr(34) & " -y -o" & Chr(34) & directory_aggiornamenti & Chr(34)
@@ -102,7 +107,7 @@ Public Class __Upgrade
                 End If
             Next
         Catch er As Exception
-            If Not __silenzioso Then
+            If Not silenzioso Then
                 __RF_errore.Show(er)
             End If
         End Try

@@ -1,10 +1,13 @@
 Imports System.Net
+Imports System.Net.Security
 Imports System.Net.Sockets
+Imports System.Security.Cryptography.X509Certificates
 Imports System.Threading
 
 ''' <summary>
-''' Server di aggiornamento dei test: HttpListener su 127.0.0.1 che serve i file di una cartella
-''' sotto /download/ e annota le richieste.
+''' Server di aggiornamento dei test: HTTPS su 127.0.0.1 che serve i file di una cartella
+''' sotto /download/ e annota le richieste. Il certificato, fatto con openssl per ogni server,
+''' è il solo che i client accettano finché il server è aperto.
 ''' </summary>
 Public Class ServerLocale
     Implements IDisposable
@@ -12,16 +15,18 @@ Public Class ServerLocale
     Public ReadOnly cartella As String
     Public ReadOnly indirizzo As String
     Public ReadOnly richieste As New List(Of String)
-    Private ReadOnly ascolto As New HttpListener
+    Private ReadOnly ascolto As New TcpListener(IPAddress.Loopback, 0)
+    Private ReadOnly certificato As X509Certificate2
 
     Public Sub New(cartella As String)
         Me.cartella = cartella
-        Dim porta As New TcpListener(IPAddress.Loopback, 0)
-        porta.Start()
-        indirizzo = "127.0.0.1:" & CType(porta.LocalEndpoint, IPEndPoint).Port
-        porta.Stop()
-        ascolto.Prefixes.Add("http://" & indirizzo & "/")
+        Dim cartella_certificato As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "rfcert_" & Guid.NewGuid.ToString("N"))).FullName
+        Openssl(cartella_certificato, "req -x509 -newkey rsa:2048 -nodes -days 2 -subj /CN=127.0.0.1 -keyout chiave.pem -out certificato.pem")
+        Openssl(cartella_certificato, "pkcs12 -export -in certificato.pem -inkey chiave.pem -passout pass: -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1 -out server.pfx")
+        certificato = New X509Certificate2(Path.Combine(cartella_certificato, "server.pfx"), String.Empty)
+        ServicePointManager.ServerCertificateValidationCallback = Function(mittente, ricevuto, catena, errori) ricevuto IsNot Nothing AndAlso ricevuto.GetCertHashString() = certificato.GetCertHashString()
         ascolto.Start()
+        indirizzo = "127.0.0.1:" & CType(ascolto.LocalEndpoint, IPEndPoint).Port
         Dim servizio As New Thread(AddressOf Servi) With {.IsBackground = True}
         servizio.Start()
     End Sub
@@ -34,29 +39,39 @@ Public Class ServerLocale
         File.WriteAllLines(Path.Combine(cartella, "rel.txt"), archivi.Select(Function(a) cifratura.ToHex2(cifratura.RijndaelEncrypt(String.Empty, a))))
     End Sub
 
+    Private Shared Sub Openssl(cartella As String, argomenti As String)
+        Using p As Process = Process.Start(New ProcessStartInfo("openssl", argomenti) With {.WorkingDirectory = cartella, .UseShellExecute = False, .RedirectStandardError = True})
+            p.StandardError.ReadToEnd()
+            p.WaitForExit()
+        End Using
+    End Sub
+
     Private Sub Servi()
         Try
             Do
-                Dim contesto As HttpListenerContext = ascolto.GetContext()
-                Dim nome As String = contesto.Request.Url.AbsolutePath.Replace("/download/", String.Empty)
-                SyncLock richieste
-                    richieste.Add(nome)
-                End SyncLock
-                Dim file_locale As String = Path.Combine(cartella, nome)
-                If File.Exists(file_locale) Then
-                    Dim dati() As Byte = File.ReadAllBytes(file_locale)
-                    contesto.Response.OutputStream.Write(dati, 0, dati.Length)
-                Else
-                    contesto.Response.StatusCode = 404
-                End If
-                contesto.Response.Close()
+                Using cliente As TcpClient = ascolto.AcceptTcpClient(), canale As New SslStream(cliente.GetStream())
+                    canale.AuthenticateAsServer(certificato)
+                    Dim lettore As New StreamReader(canale)
+                    Dim nome As String = lettore.ReadLine().Split(" "c)(1).Replace("/download/", String.Empty)
+                    Do Until lettore.ReadLine() = String.Empty
+                    Loop
+                    SyncLock richieste
+                        richieste.Add(nome)
+                    End SyncLock
+                    Dim file_locale As String = Path.Combine(cartella, nome)
+                    Dim dati() As Byte = If(File.Exists(file_locale), File.ReadAllBytes(file_locale), New Byte() {})
+                    Dim intestazione() As Byte = Text.Encoding.ASCII.GetBytes("HTTP/1.1 " & If(File.Exists(file_locale), "200 OK", "404 Not Found") & vbCrLf & "Content-Length: " & dati.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
+                    canale.Write(intestazione, 0, intestazione.Length)
+                    canale.Write(dati, 0, dati.Length)
+                End Using
             Loop
         Catch ex As Exception
         End Try
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ascolto.Close()
+        ascolto.Stop()
+        ServicePointManager.ServerCertificateValidationCallback = Nothing
     End Sub
 
 End Class

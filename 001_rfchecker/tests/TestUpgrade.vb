@@ -20,13 +20,13 @@ Public Class TestUpgrade
             Assert.False(upgrade.VerificaPresenzaUpgrade())
             Assert.Equal("1-0-0-0", upgrade.ReleaseCorrente())
             Assert.True(upgrade.ScaricaElencoVersioni())
-            Assert.Equal("02000000", upgrade.ScaricaRelease())
+            Assert.Equal("02000000", upgrade.ScaricaRelease(True))
             Assert.Equal(New String() {"rel.txt", "RF_run-2-0-0-0.zip"}, server.richieste.ToArray())
             Assert.True(File.Exists(Path.Combine(base, "__upgrade.exe")))
 
             server.Elenco("RF_run-0-9-0-0.zip")
             Assert.True(upgrade.ScaricaElencoVersioni())
-            Assert.Equal(String.Empty, upgrade.ScaricaRelease())
+            Assert.Equal(String.Empty, upgrade.ScaricaRelease(True))
         End Using
     End Sub
 

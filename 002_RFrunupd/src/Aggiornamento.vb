@@ -25,7 +25,7 @@ Module Aggiornamento
                             LogConsole.log("upgrade ver." & release_file_upgrade)
                             Dim nome_file_upgrade As String = IO.Path.Combine(__aggiornamento.directory_aggiornamenti, item_s)
                             IO.File.Delete(__aggiornamento.file_upgrade)
-                            Dim url = New Uri("http://" & __aggiornamento.server_download & "/download/" & item_s)
+                            Dim url = New Uri("https://" & __aggiornamento.server_download & "/download/" & item_s)
                             W.DownloadFile(url, nome_file_upgrade)
                             IO.File.Move(nome_file_upgrade, __aggiornamento.file_upgrade)
                             Return True

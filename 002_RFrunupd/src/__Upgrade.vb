@@ -24,10 +24,11 @@ Public Class __Upgrade
     Public Function ScaricaElencoVersioni(Optional ByVal silenzioso As Boolean = True) As Boolean
         ScaricaElencoVersioni = False
         Try
-            Dim D As New System.Net.WebClient
-            Dim url = "http://" & server_download & "/download/rel.txt"
-            Dim uri = New System.Uri(url)
-            D.DownloadFile(uri, file_versioni)
+            Using D As New System.Net.WebClient
+                Dim url = "https://" & server_download & "/download/rel.txt"
+                Dim uri = New System.Uri(url)
+                D.DownloadFile(uri, file_versioni)
+            End Using
             ScaricaElencoVersioni = True
         Catch ex As Exception
             LogConsole.log("ERRORE" & Environment.NewLine & Environment.NewLine & ex.Message.ToString & Environment.NewLine & Environment.NewLine & ex.StackTrace.ToString & Environment.NewLine & Environment.NewLine)

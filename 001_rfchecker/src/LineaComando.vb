@@ -72,7 +72,7 @@ Module LineaComando
 
         Catch ex As Exception
 
-            MessageBox.Show("Errore nella linea di comando." & Environment.NewLine & Environment.NewLine & ex.InnerException.Message.ToString & Environment.NewLine, My.Application.Info.AssemblyName & " - errore.", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("Errore nella linea di comando." & Environment.NewLine & Environment.NewLine & ex.Message.ToString & Environment.NewLine, My.Application.Info.AssemblyName & " - errore.", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             Return False
 

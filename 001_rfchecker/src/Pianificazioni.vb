@@ -11,7 +11,7 @@ Module Pianificazioni
             _ProcessBuilder = New Process
             With _ProcessBuilder
                 .StartInfo.FileName = "SCHTASKS"
-                .StartInfo.Arguments = "/delete /F /TN " & nome_pianificazione
+                .StartInfo.Arguments = "/delete /F /TN """ & nome_pianificazione & """"
                 .StartInfo.UseShellExecute = False
                 .StartInfo.WindowStyle = ProcessWindowStyle.Minimized
                 .StartInfo.RedirectStandardError = True
@@ -28,6 +28,7 @@ Module Pianificazioni
                 If _esito <> 0 Then
                     log(_errori_)
                 End If
+                .Dispose()
             End With
             Return True
         Catch er As Exception
@@ -83,6 +84,7 @@ Module Pianificazioni
                         log(_errori_)
                     End If
                     _creato = True
+                    .Dispose()
                 End With
             End If
         Catch er As Exception
@@ -143,6 +145,7 @@ Module Pianificazioni
                         Next
                         log(_temp)
                     End If
+                    .Dispose()
                 End With
             End If
             If _lista_schtask_nt4.Contains("RobotEvolution"",") Then
@@ -169,8 +172,8 @@ Module Pianificazioni
                     _ProcessBuilder = New Process
                     With _ProcessBuilder
                         .StartInfo.FileName = "SCHTASKS"
-                        .StartInfo.Arguments = "/create /F /TN " & _nome_pianificazione & " /SC ONCE /ST 04:00 " _
-                                                    & "/RL HIGHEST  /RU " & Environment.UserName.ToString & " " _
+                        .StartInfo.Arguments = "/create /F /TN """ & _nome_pianificazione & """ /SC ONCE /ST 04:00 " _
+                                                    & "/RL HIGHEST  /RU """ & Environment.UserName.ToString & """ " _
                                                     & "/TR " & """" & "\" & """" & __programmi_gestionale & "\bin\runprg.exe\" & """" & " robotdisclp.exe " & """"
                         .StartInfo.WorkingDirectory = __programmi_gestionale
                         .StartInfo.UseShellExecute = False
@@ -190,6 +193,7 @@ Module Pianificazioni
                             log(_errori_)
                         End If
                         _creato = True
+                        .Dispose()
                     End With
                 End If
             ElseIf Not __w10 AndAlso _lista_schtask_nt4.Contains(_nome_pianificazione & """,") Then
@@ -261,6 +265,7 @@ Module Pianificazioni
                         End If
                         log("")
                     End If
+                    .Dispose()
                 End With
             End If
         Catch er As Exception

@@ -50,7 +50,7 @@ Public Class RF_LicenzaForm
                 For Each item_sorgente In listview_sorgente.Items
                     item = item_sorgente.Clone
                     For Each subitem In item_sorgente.SubItems
-                        item.SubItems.Add(New ListViewItem.ListViewSubItem(item, subitem.Text, subitem.ForeColor, subitem.BackColor, subitem.Font))
+                        item.SubItems(item_sorgente.SubItems.IndexOf(subitem)) = New ListViewItem.ListViewSubItem(item, subitem.Text, subitem.ForeColor, subitem.BackColor, subitem.Font)
                     Next
                     Me.ListView1.Items.Add(item)
                     ' Scrolls so the most recently copied item is visible.

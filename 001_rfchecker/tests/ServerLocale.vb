@@ -59,8 +59,9 @@ Public Class ServerLocale
                         richieste.Add(nome)
                     End SyncLock
                     Dim file_locale As String = Path.Combine(cartella, nome)
-                    Dim dati() As Byte = If(File.Exists(file_locale), File.ReadAllBytes(file_locale), New Byte() {})
-                    Dim intestazione() As Byte = Text.Encoding.ASCII.GetBytes("HTTP/1.1 " & If(File.Exists(file_locale), "200 OK", "404 Not Found") & vbCrLf & "Content-Length: " & dati.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
+                    Dim trovato As Boolean = File.Exists(file_locale)
+                    Dim dati() As Byte = If(trovato, File.ReadAllBytes(file_locale), New Byte() {})
+                    Dim intestazione() As Byte = Text.Encoding.ASCII.GetBytes("HTTP/1.1 " & If(trovato, "200 OK", "404 Not Found") & vbCrLf & "Content-Length: " & dati.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
                     canale.Write(intestazione, 0, intestazione.Length)
                     canale.Write(dati, 0, dati.Length)
                 End Using

@@ -6,10 +6,9 @@ Module Pianificazioni
     Private Function cancella_task(ByVal nome_pianificazione As String) As Boolean
         Try
             Dim _esito As Integer
-            Dim _ProcessBuilder As New Process
+            Dim _processo As New Process
 
-            _ProcessBuilder = New Process
-            With _ProcessBuilder
+            With _processo
                 .StartInfo.FileName = "SCHTASKS"
                 .StartInfo.Arguments = "/delete /F /TN """ & nome_pianificazione & """"
                 .StartInfo.UseShellExecute = False
@@ -47,7 +46,7 @@ Module Pianificazioni
         'SCHTASKS /CREATE /TN NomeOperazione /SC DAILY /ST OraInizio /RU SYSTEM 
 
         Try
-            Dim _ProcessBuilder As Process
+            Dim _processo As Process
             Dim _win_xp As Boolean = __os_version < "6"
 
             If __install OrElse Not lista_pianificazioni.Contains(nome_pianificazione & """,") Then
@@ -57,8 +56,8 @@ Module Pianificazioni
                 End If
 
                 'pianificazione non trovata
-                _ProcessBuilder = New Process
-                With _ProcessBuilder
+                _processo = New Process
+                With _processo
                     .StartInfo.FileName = "SCHTASKS"
                     .StartInfo.Arguments = ("/create /TN " & nome_pianificazione & " " _
                                             & "/SC DAILY " _
@@ -102,7 +101,7 @@ Module Pianificazioni
             Dim _creato As Boolean
             Dim _lista_schtask_nt4 As String
             Dim _nome_pianificazione As String
-            Dim _cartella_common As String = Path.Combine(__cartella_common, Path.GetFileName(__rfrun_exe))
+            Dim _path_rfrun As String = Path.Combine(__cartella_common, Path.GetFileName(__rfrun_exe))
             Dim _path_seacheck_upd As String = Path.Combine(__cartella_common, __runupd_exe)
             Dim _win_xp As Boolean = __os_version < "6"
 
@@ -113,8 +112,8 @@ Module Pianificazioni
             CancellaVecchiaSeaCheck()
             If Not __install Then
                 'recupera l'elenco delle pianificazioni attive
-                Dim _ProcessBuilder As New Process
-                With _ProcessBuilder
+                Dim _processo As New Process
+                With _processo
                     .StartInfo.FileName = "SCHTASKS"
                     .StartInfo.Arguments = "/query /fo csv "
                     .StartInfo.UseShellExecute = False
@@ -157,23 +156,22 @@ Module Pianificazioni
             If crea_task("SeaCheck1", _lista_schtask_nt4, _path_seacheck_upd, "16:00:00") Then _creato = True
 
             'create
-            If crea_task("SeaCheck2", _lista_schtask_nt4, _cartella_common, "10:30:00", "/log") Then _creato = True
-            If crea_task("SeaCheck3", _lista_schtask_nt4, _cartella_common, "14:00:00") Then _creato = True
-            If crea_task("SeaCheck4", _lista_schtask_nt4, _cartella_common, "16:30:00") Then _creato = True
-            If crea_task("SeaCheck5", _lista_schtask_nt4, _cartella_common, "06:15:00", "/log") Then _creato = True
+            If crea_task("SeaCheck2", _lista_schtask_nt4, _path_rfrun, "10:30:00", "/log") Then _creato = True
+            If crea_task("SeaCheck3", _lista_schtask_nt4, _path_rfrun, "14:00:00") Then _creato = True
+            If crea_task("SeaCheck4", _lista_schtask_nt4, _path_rfrun, "16:30:00") Then _creato = True
+            If crea_task("SeaCheck5", _lista_schtask_nt4, _path_rfrun, "06:15:00", "/log") Then _creato = True
 
             'crea-cancella USER BACK-TASK disclp
-            _nome_pianificazione = "Robot_" & Environment.UserName.ToString
+            _nome_pianificazione = "Robot_" & Environment.UserName
             If Not _win_xp AndAlso __w10 Then
                 'la pianificazione non esiste ancora
                 If __install OrElse Not _lista_schtask_nt4.Contains(_nome_pianificazione & """,") Then
                     'crea task utente
-                    Dim _ProcessBuilder As New Process
-                    _ProcessBuilder = New Process
-                    With _ProcessBuilder
+                    Dim _processo As New Process
+                    With _processo
                         .StartInfo.FileName = "SCHTASKS"
                         .StartInfo.Arguments = "/create /F /TN """ & _nome_pianificazione & """ /SC ONCE /ST 04:00 " _
-                                                    & "/RL HIGHEST  /RU """ & Environment.UserName.ToString & """ " _
+                                                    & "/RL HIGHEST  /RU """ & Environment.UserName & """ " _
                                                     & "/TR " & """" & "\" & """" & __programmi_gestionale & "\bin\runprg.exe\" & """" & " robotdisclp.exe " & """"
                         .StartInfo.WorkingDirectory = __programmi_gestionale
                         .StartInfo.UseShellExecute = False
@@ -242,8 +240,8 @@ Module Pianificazioni
         Try
             If Not __install Then
                 'recupera le informazioni della pianificazione
-                Dim _ProcessBuilder = New Process
-                With _ProcessBuilder
+                Dim _processo = New Process
+                With _processo
                     .StartInfo.FileName = "SCHTASKS"
                     .StartInfo.Arguments = "/query /fo csv /tn " & nome_pianificazione & " /v"
                     .StartInfo.UseShellExecute = False

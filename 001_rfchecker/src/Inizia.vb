@@ -20,7 +20,7 @@ Public Class Inizia
 
                 __release_checker = Versione(__dll_checker)
                 __os_version = Versione_OS()
-                __MAC = __ll.IndirizzoMAC()
+                __MAC = __lan.IndirizzoMAC()
                 'la connessione alle licenze viene dalla configurazione del programma ospite
                 __connessione_licenze = ConfigurationManager.AppSettings("connessione_licenze") & String.Empty
 

@@ -56,7 +56,7 @@ Module VariabiliApplicazione
     Public __MAC As String = String.Empty
     Public __RF_licenza As New __GestioneLicenza()
     Public __RF_errore As New RF_Errore()
-    Public __ll As New RF_LAN
+    Public __lan As New RF_LAN
     Public __internet As Boolean = False
     Public __os_version As String = String.Empty
     Public lf As New RF_LicenzaForm()

@@ -15,7 +15,7 @@ Module LineaComando
 
             For Each arg As String In argomenti
 
-                __linea_comando &= arg.ToString & " "
+                __linea_comando &= arg & " "
 
                 '
                 'rimuove gli spazi dai parametri (eventualmente comodi se sono tra doppi apici)

@@ -11,7 +11,7 @@ Module LogConsole
             If stringa = String.Empty Then
                 stringa = Environment.NewLine
             Else
-                Dim info_user As String = String.Format("{0} {1} {2,-12} {3,-30} --> ", {Now.ToString("d"), Now.ToString("HH:mm:ss"), "rf_checker", My.Computer.Name.ToString & "/" & Environment.UserName})
+                Dim info_user As String = String.Format("{0} {1} {2,-12} {3,-30} --> ", {Now.ToString("d"), Now.ToString("HH:mm:ss"), "rf_checker", My.Computer.Name & "/" & Environment.UserName})
                 stringa = info_user & " " & stringa & Environment.NewLine
             End If
 

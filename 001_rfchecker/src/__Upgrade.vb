@@ -38,8 +38,7 @@ Public Class __Upgrade
         Dim _trovato As Boolean = False
         Try
             Using _down As New System.Net.WebClient
-                Dim _add As String = "https://" & server_download & "/download/rel.txt"
-                Dim _uri As New Uri(_add)
+                Dim _uri As New Uri("https://" & server_download & "/download/rel.txt")
                 _down.DownloadFile(_uri, file_versioni)
             End Using
             _trovato = True
@@ -79,7 +78,7 @@ Public Class __Upgrade
                 Dim ln As String = crypt.RijndaelDecrypt(KeyCrypt, crypt.ToByte2(ln_crypt))
                 Dim _sp() As String = Split(IO.Path.GetFileNameWithoutExtension(ln), "-")
                 If _sp.Length = 5 Then
-                    If LCase(_sp(0).ToString).Contains(LCase(stringa_ricerca)) Then
+                    If LCase(_sp(0)).Contains(LCase(stringa_ricerca)) Then
                         Dim _rel_sorgente As String = _sp(1).PadLeft(2, "0"c) & _sp(2).PadLeft(2, "0"c) & _sp(3).PadLeft(2, "0"c) & _sp(4).PadLeft(2, "0"c)
                         If _rel_sorgente > _rel_controllo Then
                             If Not esegui_download Then
@@ -92,14 +91,14 @@ Public Class __Upgrade
                             Dim _uri As New Uri("https://" & server_download & "/download/" & ln)
                             W.DownloadFile(_uri, _local_file)
                             'estrai
-                            Dim _cmd As String = Chr(34) & Path.Combine(__cartella_common, "7za.exe") & Chr(34) & " e " & Chr(34) & _local_file & Chr(34) & " -y -o" & Chr(34) & directory_aggiornamenti & Chr(34)
+                            Dim _cmd As String = ControlChars.Quote & Path.Combine(__cartella_common, "7za.exe") & ControlChars.Quote & " e " & ControlChars.Quote & _local_file & ControlChars.Quote & " -y -o" & ControlChars.Quote & directory_aggiornamenti & ControlChars.Quote
                             Shell(_cmd, AppWinStyle.MinimizedNoFocus, True)
                             'rinomina
                             Dim _file_upgrade_tmp As String = Path.Combine(directory_aggiornamenti, _sp(0) & ".exe")
                             If IO.File.Exists(_file_upgrade_tmp) Then
                                 IO.File.Delete(file_upgrade)
                                 IO.File.Move(_file_upgrade_tmp, file_upgrade)
-                                _release_trovata = _rel_sorgente.ToString
+                                _release_trovata = _rel_sorgente
                                 Exit Try
                             End If
                         End If

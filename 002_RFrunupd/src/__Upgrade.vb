@@ -24,10 +24,9 @@ Public Class __Upgrade
     Public Function ScaricaElencoVersioni(Optional ByVal silenzioso As Boolean = True) As Boolean
         ScaricaElencoVersioni = False
         Try
-            Using D As New System.Net.WebClient
-                Dim url = "https://" & server_download & "/download/rel.txt"
-                Dim uri = New System.Uri(url)
-                D.DownloadFile(uri, file_versioni)
+            Using down As New System.Net.WebClient
+                Dim uri = New System.Uri("https://" & server_download & "/download/rel.txt")
+                down.DownloadFile(uri, file_versioni)
             End Using
             ScaricaElencoVersioni = True
         Catch ex As Exception

@@ -10,23 +10,23 @@ Module LineaComando
     Function LeggiRigaComando(ByVal argomenti As ReadOnlyCollection(Of String)) As Boolean
         Try
             Dim myopt As String
-            Dim valore_opz As String
-            Dim valore_str As String
+            Dim valore As String
+            Dim parametro As String
             Dim posizione_uguale As Integer
             For Each myopt In argomenti
-                __linea_comando += myopt.ToString & " "
+                __linea_comando += myopt & " "
                 myopt = myopt.Replace(" ", String.Empty)
                 posizione_uguale = myopt.IndexOf("=")
-                valore_opz = String.Empty
-                valore_str = String.Empty
+                valore = String.Empty
+                parametro = String.Empty
                 If posizione_uguale > 0 Then
-                    valore_str = Left(myopt, posizione_uguale)
-                    valore_opz = Mid(myopt, posizione_uguale + 2)
+                    parametro = Left(myopt, posizione_uguale)
+                    valore = Mid(myopt, posizione_uguale + 2)
                 Else
-                    valore_str = myopt
+                    parametro = myopt
                 End If
-                valore_str = Trim(valore_str.ToLower)
-                Select Case valore_str
+                parametro = Trim(parametro.ToLower)
+                Select Case parametro
                     Case "/debug"
                         __verbose = True
                     Case Else

@@ -10,13 +10,13 @@ Module LogConsole
             If stringa = String.Empty Then
                 stringa = Environment.NewLine
             Else
-                Dim aa = "{0} {1} {2,-12} {3,-30} --> "
-                Dim bb(3) As Object
-                bb(0) = Now.ToString("d")
-                bb(1) = Now.ToString("HH:mm:ss")
-                bb(2) = "rf_runupd"
-                bb(3) = My.Computer.Name.ToString & "/" & Environment.UserName
-                stringa = String.Format(aa, bb) & " " & stringa + Environment.NewLine
+                Dim formato = "{0} {1} {2,-12} {3,-30} --> "
+                Dim valori(3) As Object
+                valori(0) = Now.ToString("d")
+                valori(1) = Now.ToString("HH:mm:ss")
+                valori(2) = "rf_runupd"
+                valori(3) = My.Computer.Name & "/" & Environment.UserName
+                stringa = String.Format(formato, valori) & " " & stringa + Environment.NewLine
             End If
             IO.File.AppendAllText(__log, stringa)
         Catch ex As Exception

@@ -28,10 +28,10 @@ Module Inizia
                 End If
 
                 '   installa runupd...
-                Dim cf1 As String = IO.Path.Combine(My.Application.Info.DirectoryPath, VariabiliApplicazione.__runupd_exe)
-                Dim cf2 As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common, VariabiliApplicazione.__runupd_exe)
+                Dim runupd_origine As String = IO.Path.Combine(My.Application.Info.DirectoryPath, VariabiliApplicazione.__runupd_exe)
+                Dim runupd_destinazione As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common, VariabiliApplicazione.__runupd_exe)
 
-                InstallaFiles.Installa(cf1, cf2)
+                InstallaFiles.Installa(runupd_origine, runupd_destinazione)
 
                 '   -------------------------------------------------------------
                 '   installa componenti di aggiornamento rfrun/rfrun_views_maps
@@ -46,7 +46,7 @@ Module Inizia
                 If IO.File.Exists(__aggiornamento.file_upgrade) Then
                     '   scompatta su cartella __rfrun.data 
                     '   installa il nuovo runtime
-                    Dim bat_cmd1 As String = CStr("""" & init_File7z & """ e """ & __aggiornamento.file_upgrade & """ -y -o""" & VariabiliApplicazione.__cartella_common_temp & """")
+                    Dim bat_cmd1 As String = """" & init_File7z & """ e """ & __aggiornamento.file_upgrade & """ -y -o""" & VariabiliApplicazione.__cartella_common_temp & """"
                     Shell(bat_cmd1, AppWinStyle.MinimizedNoFocus, True)
                     LogConsole.log("avvio installazione aggiornamento già scaricato " & __aggiornamento.file_upgrade)
                     LogConsole.log(bat_cmd1)
@@ -59,7 +59,7 @@ Module Inizia
                 If aggiorna_runtime() Then
                     '   scompatta su cartella __rfrun.data 
                     '   installa il nuovo runtime
-                    Dim bat_cmd As String = CStr("""" & init_File7z & """ e """ & __aggiornamento.file_upgrade & """ -y -o""" & VariabiliApplicazione.__cartella_common_temp & """")
+                    Dim bat_cmd As String = """" & init_File7z & """ e """ & __aggiornamento.file_upgrade & """ -y -o""" & VariabiliApplicazione.__cartella_common_temp & """"
                     Shell(bat_cmd, AppWinStyle.MinimizedNoFocus, True)
                     LogConsole.log("avvio installazione nuovo aggiornamento " & __aggiornamento.file_upgrade)
                     LogConsole.log(bat_cmd)
@@ -103,25 +103,25 @@ Module Inizia
     End Sub
 
     Private Sub InstallaAggiornamento()
-        Dim cnf_rfrun_exe As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common_temp, __rfrun_exe)
-        Dim cnf_runcheck As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common_temp, __dll_runcheck)
-        Dim cnf_checker As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common_temp, __dll_checker)
+        Dim origine_rfrun_exe As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common_temp, __rfrun_exe)
+        Dim origine_runcheck As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common_temp, __dll_runcheck)
+        Dim origine_checker As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common_temp, __dll_checker)
 
-        Dim dsct_rfrun_exe As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common, __rfrun_exe)
-        Dim dsct_runcheck As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common, __dll_runcheck)
-        Dim dsct_checker As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common, __dll_checker)
+        Dim destinazione_rfrun_exe As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common, __rfrun_exe)
+        Dim destinazione_runcheck As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common, __dll_runcheck)
+        Dim destinazione_checker As String = IO.Path.Combine(VariabiliApplicazione.__cartella_common, __dll_checker)
 
         '   cerca runcheck & checker aggiornati
-        If IO.File.Exists(cnf_runcheck) Then
-            If InstallaFiles.Installa(cnf_runcheck, dsct_runcheck) Then IO.File.Delete(cnf_runcheck)
+        If IO.File.Exists(origine_runcheck) Then
+            If InstallaFiles.Installa(origine_runcheck, destinazione_runcheck) Then IO.File.Delete(origine_runcheck)
         End If
 
-        If IO.File.Exists(cnf_checker) Then
-            If InstallaFiles.Installa(cnf_checker, dsct_checker) Then IO.File.Delete(cnf_checker)
+        If IO.File.Exists(origine_checker) Then
+            If InstallaFiles.Installa(origine_checker, destinazione_checker) Then IO.File.Delete(origine_checker)
         End If
 
-        If IO.File.Exists(cnf_rfrun_exe) Then
-            If InstallaFiles.Installa(cnf_rfrun_exe, dsct_rfrun_exe) Then IO.File.Delete(cnf_rfrun_exe)
+        If IO.File.Exists(origine_rfrun_exe) Then
+            If InstallaFiles.Installa(origine_rfrun_exe, destinazione_rfrun_exe) Then IO.File.Delete(origine_rfrun_exe)
         End If
     End Sub
 

@@ -47,9 +47,6 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Cerca una risorsa localizzata di tipo System.Drawing.Bitmap.
-        
-        '''<summary>
         '''  Cerca una risorsa localizzata di tipo System.Byte[].
         '''</summary>
         Friend ReadOnly Property _7za() As Byte()

@@ -198,7 +198,7 @@ Fine:   Return (__tipo_gestionale <> TipoGestionale.Nessuno)
 
         End Try
 
-Fine:   Return valore
+        Return valore
     End Function
 
     ''' <summary>
